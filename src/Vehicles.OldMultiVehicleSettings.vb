@@ -1,0 +1,5 @@
+Imports System.Xml.XPath
+Partial Public Class Vehicles
+
+
+End Class
