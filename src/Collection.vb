@@ -12,7 +12,7 @@ Friend Class Collection
 
     Friend Overrides Sub ReadXML(element As System.Xml.Linq.XElement)
 
-        Dim xmlNameSpace = XMLHelper.XMLNamespace
+        Dim xmlNameSpace = "{" & XMLHelper.XMLNamespace.NamespaceName & "}"
 
         Dim itemType As String
 

@@ -40,7 +40,7 @@ Public MustInherit Class FrameSection
     ''' </summary>
     Protected Sub ReadXMLProperties(element As System.Xml.Linq.XElement)
 
-        Dim xmlNameSpace = XMLHelper.XMLNamespace
+        Dim xmlNameSpace = "{" & XMLHelper.XMLNamespace.NamespaceName & "}"
 
         For Each item In element.Elements
 

@@ -86,7 +86,7 @@ Public Class PrecastBulbTee
 
     Friend Overrides Sub ReadXML(element As System.Xml.Linq.XElement)
 
-        Dim xmlNameSpace = XMLHelper.XMLNamespace
+        Dim xmlNameSpace = "{" & XMLHelper.XMLNamespace.NamespaceName & "}"
 
         For Each item In element.Elements
 

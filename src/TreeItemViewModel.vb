@@ -94,7 +94,7 @@ Public MustInherit Class TreeItemViewModel : Inherits ViewModelBase : Implements
   Public MustOverride Property Name As String Implements ITreeItem.Name
   Friend MustOverride ReadOnly Property FilterPredicate As Predicate(Of FilterData) Implements ITreeItem.FilterPredicate
 
-  Friend ReadOnly Property Children As ObservableCollection(Of ITreeItem)
+  Friend ReadOnly Property Children As ObservableCollection(Of ITreeItem) Implements ITreeItem.Children
     Get
       If _Children Is Nothing Then
         _Children = New ObservableCollection(Of ITreeItem)

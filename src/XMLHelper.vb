@@ -3,7 +3,7 @@ Imports System.Xml.Schema
 Imports System.Xml.Linq
 Imports System.Xml
 Imports System.Reflection
-Public Class XMLHelper
+Partial Public Class XMLHelper
 
     ''' <summary>
     ''' Element names are matched in this namespace. It must match the namespace given to
