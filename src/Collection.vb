@@ -49,8 +49,8 @@ Friend Class Collection
 
                 Dim frameSectionGeometry As FrameSection
                 Dim vehicleItem As Vehicle
-                Dim lengthUnitsItem As LengthUnit?
-                Dim forceUnitsItem As ForceUnit?
+                Dim lengthUnitsItem As LengthUnit? = Nothing
+                Dim forceUnitsItem As ForceUnit? = Nothing
 
                 'if attributes exist, get them
                 For Each att In item.Attributes

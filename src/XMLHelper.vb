@@ -128,7 +128,7 @@ Partial Public Class XMLHelper
             schema.Load(filename)
             ' The schema file is expected in a Libraries folder beside the executing assembly, and
             ' it is loaded again for each file.
-            schema.Schemas.Add("http://www.alrirex.com", IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Libraries\ZenleLixLibrary.xsd"))
+            schema.Schemas.Add("http://www.alrirex.com", IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Libraries", "ZenleLixLibrary.xsd"))
             schema.Validate(validateHandler)
 
             ' Only the last message is kept. A warning fails validation just as an error does.
