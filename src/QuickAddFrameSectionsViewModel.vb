@@ -25,7 +25,7 @@ Public Class QuickAddFrameSectionsViewModel
 #Region " Constructors "
 
     Public Sub New(library As Library)
-        MyClass.New(library, Nothing, Nothing, Nothing, Nothing)
+        MyClass.New(library, Nothing, New Dictionary(Of Integer, String), Nothing, Nothing)
     End Sub
     Public Sub New(library As Library, callback As CallbackDelegate, materials As Dictionary(Of Integer, String), region As String, standard As String)
         ' DisplayMode is set on the type, not on this instance, so it affects every
@@ -83,8 +83,8 @@ Public Class QuickAddFrameSectionsViewModel
             End If
         Next
 
-        ' The first key becomes the default material, so the dictionary needs at least one entry
-        ' here.
+        ' The first key becomes the default material. An empty dictionary gives 0, since Keys(0)
+        ' is ElementAtOrDefault(0) there.
         SelectedMaterial = _Materials.Keys(0)
     End Sub
 

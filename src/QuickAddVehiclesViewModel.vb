@@ -519,7 +519,7 @@ Public Class QuickAddVehiclesViewModel
 									context.DrawEllipse(Brushes.Black, Nothing, New Point(startw, starth), 5, 5)
 								Case VehicleAxleLoadWidthType.LaneWidthLine
 									starth = 7
-									line = 186
+									line = 193
 									context.DrawLine(pen, New Point(startw, starth), New Point(startw, line))
 								Case VehicleAxleLoadWidthType.FixedWidthLine
 									starth = 7 + ratioHeight * (frameWidth - vehicleLoad.AxleWidth) / 2
