@@ -16,8 +16,6 @@ Friend Class Collection
 
         Dim itemType As String
 
-        Dim libraryItemName = String.Empty
-
         'if attributes exist, read them
         For Each att In element.Attributes
             Select Case att.Name
@@ -49,6 +47,7 @@ Friend Class Collection
 
                 Dim frameSectionGeometry As FrameSection
                 Dim vehicleItem As Vehicle
+                Dim libraryItemName = String.Empty
                 Dim lengthUnitsItem As LengthUnit? = Nothing
                 Dim forceUnitsItem As ForceUnit? = Nothing
 

@@ -265,6 +265,8 @@ Public Class QuickAddFrameSectionsViewModel
 
     End Sub
     Private Sub DrawShape()
+        ' With no section selected there is no shape, not the last one drawn.
+        _ShapeImage = Nothing
         Dim shapeGeo As New StreamGeometry()
         Dim geoGroup As New GeometryGroup()
         Dim geoDraw As New GeometryDrawing()
@@ -345,9 +347,9 @@ Public Class QuickAddFrameSectionsViewModel
             ' Region and standard names are passed only when SaveSettings is set. Otherwise the
             ' caller gets Nothing for both.
             If _SaveSettings Then
-                _Callback.Invoke(sections, _SelectedMaterial, _SelectedRegion.Name, _SelectedStandard.Name)
+                _Callback?.Invoke(sections, _SelectedMaterial, _SelectedRegion.Name, _SelectedStandard.Name)
             Else
-                _Callback.Invoke(sections, _SelectedMaterial, Nothing, Nothing)
+                _Callback?.Invoke(sections, _SelectedMaterial, Nothing, Nothing)
             End If
         End If
     End Sub

@@ -159,8 +159,8 @@ Public Class QuickAddVehiclesViewModel
 	End Property
 
 	''' <summary>
-	''' Redraws on every read. With no selection, or with loads of zero total length, the last
-	''' drawn image is returned unchanged.
+	''' Redraws on every read. With no selection, or with loads of zero total length, there is
+	''' no image.
 	''' </summary>
 	Public ReadOnly Property PlanImage As DrawingImage
 		Get
@@ -205,7 +205,7 @@ Public Class QuickAddVehiclesViewModel
 	End Property
 	Public ReadOnly Property txtLoadPlan As String
 		Get
-			If SelectedItemName = "Select an Item" Then
+			If _SelectedItem Is Nothing Then
 				Return SelectedItemName
 			Else
 				Return String.Format(CallBackDefinitions.GetTranslation("Load Plan - {0}", "QuickAddVehicles"), SelectedItemName)
@@ -214,7 +214,7 @@ Public Class QuickAddVehiclesViewModel
 	End Property
 	Public ReadOnly Property txtLoadElevation As String
 		Get
-			If SelectedItemName = "Select an Item" Then
+			If _SelectedItem Is Nothing Then
 				Return SelectedItemName
 			Else
 				Return String.Format(CallBackDefinitions.GetTranslation("Load Elevation - {0}", "QuickAddVehicles"), SelectedItemName)
@@ -363,9 +363,9 @@ Public Class QuickAddVehiclesViewModel
 			If _SaveSettings Then
 				' Names are passed only when saving was asked for. Nothing tells the caller
 				' not to store defaults.
-				_Callback(vehiclesToImport, _SelectedRegion.Name, _SelectedStandard.Name)
+				_Callback?.Invoke(vehiclesToImport, _SelectedRegion.Name, _SelectedStandard.Name)
 			Else
-				_Callback(vehiclesToImport, Nothing, Nothing)
+				_Callback?.Invoke(vehiclesToImport, Nothing, Nothing)
 			End If
 		End If
 	End Sub
@@ -381,6 +381,7 @@ Public Class QuickAddVehiclesViewModel
 	''' down is the lane width.
 	''' </summary>
 	Private Sub DrawPlan()
+		_PlanImage = Nothing
 
 		'only draw plan image when _SelectedItem is a frame
 		If _SelectedItem IsNot Nothing Then
@@ -547,6 +548,7 @@ Public Class QuickAddVehiclesViewModel
 	''' zero load.
 	''' </summary>
 	Private Sub DrawElevation()
+		_ElevationImage = Nothing
 		'only draw plan image when _SelectedItem is a frame
 		If _SelectedItem IsNot Nothing Then
 

@@ -108,7 +108,7 @@ Public MustInherit Class TreeItemViewModel : Inherits ViewModelBase : Implements
       If _UnfilteredItems Is Nothing Then
         ' This is the default view shared by any binding to the same collection. FilteredItems
         ' uses its own CollectionViewSource, so its filter does not touch this view.
-        _UnfilteredItems = CollectionViewSource.GetDefaultView(_Children)
+        _UnfilteredItems = CollectionViewSource.GetDefaultView(Children)
       End If
       Return _UnfilteredItems
     End Get
@@ -118,7 +118,7 @@ Public MustInherit Class TreeItemViewModel : Inherits ViewModelBase : Implements
     Get
       ' Rebuilt if the view has lost its source.
       If _FilteredItems Is Nothing OrElse _FilteredItems.SourceCollection Is Nothing Then
-        Dim cvs = New CollectionViewSource With {.Source = _Children}
+        Dim cvs = New CollectionViewSource With {.Source = Children}
         _FilteredItems = cvs.View
         If _FilteredItems.CanFilter Then
           _FilteredItems.Filter = Function(i) Not CType(i, ITreeItem).IsFilteredOut

@@ -439,6 +439,9 @@ Public Class Vehicle : Inherits LibraryItem
                             skip = True
                             _NosingLoad = XMLHelper.ConvertStringToDouble(xLoad.Value)
 
+                        ' An element none of the cases know adds no load.
+                        Case Else : skip = True
+
                     End Select
 
                     If Not skip Then

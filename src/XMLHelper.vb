@@ -125,7 +125,13 @@ Partial Public Class XMLHelper
 
             ' With no resolver, loading does not fetch external resources such as DTDs.
             schema.XmlResolver = Nothing
-            schema.Load(filename)
+            Try
+                schema.Load(filename)
+            Catch ex As Exception When TypeOf ex Is XmlException OrElse TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                ' A file that is not well-formed or can't be read is refused like one that fails the schema.
+                _ValidationErrorMessage = String.Format("The XML library file {0} could not be read. {1}", filename, ex.Message)
+                Return False
+            End Try
             ' The schema file is expected in a Libraries folder beside the executing assembly, and
             ' it is loaded again for each file.
             schema.Schemas.Add("http://www.alrirex.com", IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Libraries", "ZenleLixLibrary.xsd"))

@@ -10,11 +10,12 @@ Public Class VehicleReadingTests
     End Function
 
     <Fact>
-    Public Sub Loads_EachKindAndEachFloatingChildIsOneLoadInDocumentOrder()
+    Public Sub Loads_EachKindAndEachFloatingChildIsOneLoadInDocumentOrderAndUnknownElementsAreNone()
         Dim vehicle = ReadVehicle(
             <loads axleFactor="2" horizontalLoadOnly="true">
                 <leading><uniform widthType="Lane">5</uniform></leading>
                 <fixedLength minDistance="4"><axle widthType="TwoPoints" width="1.8">100</axle></fixedLength>
+                <futureLoad/>
                 <variableLength minDistance="4" maxDistance="9"><axle>50</axle></variableLength>
                 <floatingAxleLoads doubleLaneMomentNegativeSpan="true">
                     <laneMoments widthType="OnePoint">80</laneMoments>

@@ -82,14 +82,16 @@ Public Class XMLHelperTests
     <Theory>
     <InlineData("misspelt")>
     <InlineData("notANumber")>
-    Public Sub ReadFilesInFolders_RefusesFileThatFailsTheSchema(fault As String)
+    <InlineData("notWellFormed")>
+    Public Sub ReadFilesInFolders_RefusesFileThatFailsTheSchemaOrIsNotWellFormed(fault As String)
         Dim file = Sections(40)
         If fault = "misspelt" Then
             file.Descendants(Ns + "properties").Single().Name = Ns + "propertys"
-        Else
+        ElseIf fault = "notANumber" Then
             file.Descendants(Ns + "totalDepth").First().Value = "deep"
         End If
         Dim folder = WriteFolder(("Bad.XML", file))
+        If fault = "notWellFormed" Then IO.File.AppendAllText(IO.Path.Combine(folder, "Bad.XML"), "<library>")
 
         Assert.Throws(Of PlatformNotSupportedException)(Function() New XMLHelper().ReadFilesInFolders({folder}))
     End Sub
