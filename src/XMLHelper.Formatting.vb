@@ -9,8 +9,7 @@ Partial Public Class XMLHelper
     Public Shared Function ConvertDoubleToString(ByVal item As Double?) As String
 
         ' Nothing becomes 0, so a missing value is written as "0".
-        Dim itemValue As Double = item.GetValueOrDefault
-        Return itemValue.ToString(CultureInfo.InvariantCulture)
+        Return item.GetValueOrDefault().ToString(CultureInfo.InvariantCulture)
 
     End Function
 
