@@ -36,10 +36,8 @@ Friend Class StandardViewModel : Inherits TreeItemViewModel
 
       Case LibraryDisplayMode.FrameSections
         _Children = New ObservableCollection(Of ITreeItem)
-        ' The key is checked by enum name but read by literal, so the two strings must stay
-        ' equal.
         If _Standard.Items.ContainsKey(CollectionType.FrameSections.ToString) Then
-          _FrameSectionsCollection = CType(_Standard.Items.Item("FrameSections"), Collection)
+          _FrameSectionsCollection = CType(_Standard.Items.Item(CollectionType.FrameSections.ToString), Collection)
           ' Sections get no parent here. CreateFrameSectionGroups reparents them to their
           ' groups.
           _FrameSections = New ObservableCollection(Of FrameSectionViewModel)(From x In _FrameSectionsCollection.Items Select New FrameSectionViewModel(CType(x.Value, FrameSection), Nothing))
@@ -50,7 +48,7 @@ Friend Class StandardViewModel : Inherits TreeItemViewModel
         ' If there is no Vehicles entry, _Children stays Nothing. The Children getter creates an
         ' empty list on first read.
         If _Standard.Items.ContainsKey(CollectionType.Vehicles.ToString) Then
-          Dim vehiclesCollection = CType(_Standard.Items.Item("Vehicles"), Collection)
+          Dim vehiclesCollection = CType(_Standard.Items.Item(CollectionType.Vehicles.ToString), Collection)
           _Children = New ObservableCollection(Of ITreeItem)(From x In vehiclesCollection.Items Select New VehicleViewModel(CType(x.Value, Vehicle), Me))
         End If
 

@@ -6,8 +6,8 @@ Imports System.Reflection
 Partial Public Class XMLHelper
 
     ''' <summary>
-    ''' Element names are matched in this namespace. It must match the namespace given to
-    ''' Schemas.Add in IsXMLLibraryFileValid.
+    ''' Element names are matched in this namespace, and the schema is added under it in
+    ''' IsXMLLibraryFileValid.
     ''' </summary>
     Friend Shared ReadOnly Property XMLNamespace() As XNamespace
         Get
@@ -134,7 +134,7 @@ Partial Public Class XMLHelper
             End Try
             ' The schema file is expected in a Libraries folder beside the executing assembly, and
             ' it is loaded again for each file.
-            schema.Schemas.Add("http://www.alrirex.com", IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Libraries", "ZenleLixLibrary.xsd"))
+            schema.Schemas.Add(XMLNamespace.NamespaceName, IO.Path.Combine(IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Libraries", "ZenleLixLibrary.xsd"))
             schema.Validate(validateHandler)
 
             ' Only the last message is kept. A warning fails validation just as an error does.
