@@ -40,11 +40,11 @@ Public Class PrecastBulbTee
         Dim points = New Windows.Media.PointCollection
 
         ' Dimension calculations
-        Dim RTF = (_TopFlangeWidth - _WebThicknessTop - (2 * _TopFlangeInnerFilletWidth)) / 2
-        Dim BTF = (_BottomFlangeWidth - _WebThicknessBottom - (2 * _BottomFlangeInnerFilletWidth)) / 2
+        Dim topFlangeBevel = (_TopFlangeWidth - _WebThicknessTop - (2 * _TopFlangeInnerFilletWidth)) / 2
+        Dim bottomFlangeBevel = (_BottomFlangeWidth - _WebThicknessBottom - (2 * _BottomFlangeInnerFilletWidth)) / 2
         ' Straight web length between the fillets. Example: 1600-100-50-50-150-100-100 = 1050. It
         ' is negative if these depths exceed TotalDepth, and the points are built anyway.
-        Dim WebLen = _TotalDepth - _TopFlangeDepth - _TopFlangeOuterFilletDepth - _TopFlangeInnerFilletDepth - _BottomFlangeDepth - _BottomFlangeOuterFilletDepth - _BottomFlangeInnerFilletDepth
+        Dim webLength = _TotalDepth - _TopFlangeDepth - _TopFlangeOuterFilletDepth - _TopFlangeInnerFilletDepth - _BottomFlangeDepth - _BottomFlangeOuterFilletDepth - _BottomFlangeInnerFilletDepth
         With points
 
             ' The wider flange starts at x = 0 and the narrower one is centred over it. Example:
@@ -56,13 +56,13 @@ Public Class PrecastBulbTee
             End If
             .Add(New Windows.Point(points(0).X + _TopFlangeWidth, points(0).Y))
             .Add(New Windows.Point(points(1).X, points(1).Y + _TopFlangeDepth))
-            .Add(New Windows.Point(points(2).X - RTF, points(2).Y + _TopFlangeOuterFilletDepth))
+            .Add(New Windows.Point(points(2).X - topFlangeBevel, points(2).Y + _TopFlangeOuterFilletDepth))
             .Add(New Windows.Point(points(3).X - _TopFlangeInnerFilletWidth, points(3).Y + _TopFlangeInnerFilletDepth))
             ' The web widens by half the thickness difference on each side. The same offset is
             ' used on the left side going up.
-            .Add(New Windows.Point(points(4).X + 0.5 * (_WebThicknessBottom - _WebThicknessTop), points(4).Y + WebLen))
+            .Add(New Windows.Point(points(4).X + 0.5 * (_WebThicknessBottom - _WebThicknessTop), points(4).Y + webLength))
             .Add(New Windows.Point(points(5).X + _BottomFlangeInnerFilletWidth, points(5).Y + _BottomFlangeInnerFilletDepth))
-            .Add(New Windows.Point(points(6).X + BTF, points(6).Y + _BottomFlangeOuterFilletDepth))
+            .Add(New Windows.Point(points(6).X + bottomFlangeBevel, points(6).Y + _BottomFlangeOuterFilletDepth))
             ' The vertical edge of the bottom flange stops short by the chamfer, which is then cut
             ' at equal x and y.
             .Add(New Windows.Point(points(7).X, points(7).Y + (_BottomFlangeDepth - _BottomFlangeChamfer)))
@@ -72,11 +72,11 @@ Public Class PrecastBulbTee
             .Add(New Windows.Point(points(9).X - _BottomFlangeWidth + (2 * _BottomFlangeChamfer), points(9).Y))
             .Add(New Windows.Point(points(10).X - _BottomFlangeChamfer, points(10).Y - _BottomFlangeChamfer))
             .Add(New Windows.Point(points(11).X, points(11).Y + _BottomFlangeChamfer - _BottomFlangeDepth))
-            .Add(New Windows.Point(points(12).X + BTF, points(12).Y - _BottomFlangeOuterFilletDepth))
+            .Add(New Windows.Point(points(12).X + bottomFlangeBevel, points(12).Y - _BottomFlangeOuterFilletDepth))
             .Add(New Windows.Point(points(13).X + _BottomFlangeInnerFilletWidth, points(13).Y - _BottomFlangeInnerFilletDepth))
-            .Add(New Windows.Point(points(14).X + 0.5 * (_WebThicknessBottom - _WebThicknessTop), points(14).Y - WebLen))
+            .Add(New Windows.Point(points(14).X + 0.5 * (_WebThicknessBottom - _WebThicknessTop), points(14).Y - webLength))
             .Add(New Windows.Point(points(15).X - _TopFlangeInnerFilletWidth, points(15).Y - _TopFlangeInnerFilletDepth))
-            .Add(New Windows.Point(points(16).X - RTF, points(16).Y - _TopFlangeOuterFilletDepth))
+            .Add(New Windows.Point(points(16).X - topFlangeBevel, points(16).Y - _TopFlangeOuterFilletDepth))
 
         End With
 

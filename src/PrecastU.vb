@@ -42,7 +42,7 @@ Public Class PrecastU
         Dim topFlangeControlOffset As Double
 		' Horizontal run of each outer web face, from the end of the outer top fillet to the
 		' bottom flange edge.
-		Dim topFlandgeOuterOffset = 0.5 * (Me.TopFlangeWidth - 2 * Me.TopFlangeOuterFilletWidth - Me.BottomFlangeWidth)
+		Dim topFlangeOuterOffset = 0.5 * (Me.TopFlangeWidth - 2 * Me.TopFlangeOuterFilletWidth - Me.BottomFlangeWidth)
 
 		depthBelowTopFlangeInner = Me.TotalDepth - Me.TopFlangeDepthInner - Me.TopFlangeInnerFilletDepth
 		' Vertical run of the outer web face. It is the divisor for the slope, so it must be
@@ -51,14 +51,14 @@ Public Class PrecastU
 		Dim webDepth = depthBelowTopFlangeInner - Me.BottomFlangeDepth - Me.BottomFlangeFilletDepth
 		' Angle of the webs from vertical. Example: an offset of 15 over a depth of 20 gives tan
 		' 0.75 and cos 0.8.
-		webSlopeOuter = Math.Atan(topFlandgeOuterOffset / depthBelowTopFlangeOuter)
+		webSlopeOuter = Math.Atan(topFlangeOuterOffset / depthBelowTopFlangeOuter)
 		' Horizontal width of a sloped web whose WebThickness is measured square to its faces.
 		' With cos 0.8 a thickness of 6 spans 7.5.
 		webMiddleThickness = Me.WebThickness / Math.Cos(webSlopeOuter)
 		' x where the inner fillet meets the underside of the left top flange. It is the outer
 		' face's x at height depthBelowTopFlangeInner above the soffit, plus the horizontal web
 		' width, plus the inner fillet width.
-		topFlangeControlOffset = 0.5 * (Me.TopFlangeWidth - Me.BottomFlangeWidth) - topFlandgeOuterOffset * (depthBelowTopFlangeInner / depthBelowTopFlangeOuter) + webMiddleThickness + Me.TopFlangeInnerFilletWidth
+		topFlangeControlOffset = 0.5 * (Me.TopFlangeWidth - Me.BottomFlangeWidth) - topFlangeOuterOffset * (depthBelowTopFlangeInner / depthBelowTopFlangeOuter) + webMiddleThickness + Me.TopFlangeInnerFilletWidth
 		' This length makes the right half mirror the left. After the inner floor, the right
 		' fillets and the web, the top returns at TopFlangeWidth - topFlangeControlOffset, and the
 		' right flange tip lands at x = TopFlangeWidth.
@@ -89,7 +89,7 @@ Public Class PrecastU
 			''This begins top left of bottom flange and steps clockwise
             .Add(New Point(polygon(11).X, polygon(11).Y + Me.TopFlangeDepthOuter))
             .Add(New Point(polygon(12).X - Me.TopFlangeOuterFilletWidth, polygon(12).Y + Me.TopFlangeOuterFilletDepth)) 'topFlangeSoffit
-            ' tan(webSlopeOuter) times depthBelowTopFlangeOuter equals topFlandgeOuterOffset. This
+            ' tan(webSlopeOuter) times depthBelowTopFlangeOuter equals topFlangeOuterOffset. This
             ' point is therefore the bottom flange's right edge, at x = (TopFlangeWidth +
             ' BottomFlangeWidth)/2 and y = TotalDepth.
             .Add(New Point(polygon(13).X - Math.Tan(webSlopeOuter) * depthBelowTopFlangeOuter, polygon(13).Y + depthBelowTopFlangeOuter))  'xFlangeWebLeftOuterTop 
