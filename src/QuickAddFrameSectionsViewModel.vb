@@ -323,13 +323,13 @@ Public Class QuickAddFrameSectionsViewModel
         For Each region In _Data.Children
             Dim rvm As RegionViewModel = CType(region, RegionViewModel)
             For Each standard In rvm.Children
-                Dim san As StandardViewModel = CType(standard, StandardViewModel)
-                For Each group In san.Children
+                Dim svm As StandardViewModel = CType(standard, StandardViewModel)
+                For Each group In svm.Children
                     Dim gvm As FrameSectionGroupViewModel = CType(group, FrameSectionGroupViewModel)
                     For Each sect In gvm.Children
-                        Dim smv As FrameSectionViewModel = CType(sect, FrameSectionViewModel)
-                        If (smv.IsSelected = True) Then
-                            sections.Add(smv.Section)
+                        Dim fsvm As FrameSectionViewModel = CType(sect, FrameSectionViewModel)
+                        If (fsvm.IsSelected = True) Then
+                            sections.Add(fsvm.Section)
                         End If
                     Next
                 Next

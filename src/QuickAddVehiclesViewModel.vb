@@ -383,25 +383,25 @@ Public Class QuickAddVehiclesViewModel
 	Private Sub DrawPlan()
 		_PlanImage = Nothing
 
-		'only draw plan image when _SelectedItem is a frame
+		'only draw plan image when _SelectedItem is a vehicle
 		If _SelectedItem IsNot Nothing Then
 
-			' frame is used later without a check, so any selected item must be a
+			' vehicle is used later without a check, so any selected item must be a
 			' VehicleViewModel.
-			Dim frame As VehicleViewModel = TryCast(_SelectedItem, VehicleViewModel)
+			Dim vehicle As VehicleViewModel = TryCast(_SelectedItem, VehicleViewModel)
 
 			Dim drawing As New DrawingGroup
 			Dim pen As New Pen(Brushes.Blue, 1)
-			Dim minUniformWidth, minWidth As Double
+			Dim maxUniformWidth, minWidth As Double
 			Dim hasLeadingLoad, hasTrailingLoad As Boolean
 
 			'Get initial layout values
-			For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+			For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 				' set minimum uniformWidth
 				If vehicleLoad.UniformWidthType = VehicleUniformLoadWidthType.Fixed Then
-					' Despite the name, this keeps the widest fixed uniform width, and the
-					' axle widths below as well.
-					If minUniformWidth < vehicleLoad.UniformWidth Then minUniformWidth = vehicleLoad.UniformWidth
+					' This keeps the widest fixed uniform width, and the axle widths below as
+					' well.
+					If maxUniformWidth < vehicleLoad.UniformWidth Then maxUniformWidth = vehicleLoad.UniformWidth
 				End If
 				'Set load width from vehicle load
 				If vehicleLoad.LengthType <> VehicleLoadType.TrailingLoad AndAlso
@@ -409,7 +409,7 @@ Public Class QuickAddVehiclesViewModel
 							vehicleLoad.LengthType <> VehicleLoadType.FloatingAxleOther AndAlso
 							vehicleLoad.AxleWidthType <> VehicleAxleLoadWidthType.OnePoint AndAlso
 							vehicleLoad.AxleWidthType <> VehicleAxleLoadWidthType.LaneWidthLine Then
-					If minUniformWidth < vehicleLoad.AxleWidth Then minUniformWidth = vehicleLoad.AxleWidth
+					If maxUniformWidth < vehicleLoad.AxleWidth Then maxUniformWidth = vehicleLoad.AxleWidth
 				End If
 				'Set minimum length
 				If vehicleLoad.LengthType = VehicleLoadType.FixedLength OrElse vehicleLoad.LengthType = VehicleLoadType.VariableLength Then
@@ -424,20 +424,20 @@ Public Class QuickAddVehiclesViewModel
 
 			' Zero is replaced by 1 so the frame width and the leading or trailing length are
 			' never zero.
-			If minUniformWidth = 0 Then minUniformWidth = 1
+			If maxUniformWidth = 0 Then maxUniformWidth = 1
 			If minWidth = 0 Then minWidth = 1
 
 			' For example, an edge of 0.5 and a width of 3 give a frameWidth of 4 and a
 			' ratioHeight of 46.5. A fixed width of 2 then starts at 7 + 46.5 * 1 = 53.5 and
 			' is 93 high, which centres it.
-			Dim frameWidth As Double = 2 * frame.Vehicle.Settings.LaneExteriorEdge + minUniformWidth
+			Dim frameWidth As Double = 2 * vehicle.Vehicle.Settings.LaneExteriorEdge + maxUniformWidth
 			Dim leadingLength As Double = 0
 			Dim trailingLength As Double = 0
 			Dim length As Double = 0
 			If hasLeadingLoad Then leadingLength = minWidth
 			If hasTrailingLoad Then trailingLength = minWidth
 
-			For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+			For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 				If vehicleLoad.LengthType = VehicleLoadType.FixedLength OrElse vehicleLoad.LengthType = VehicleLoadType.VariableLength Then length += vehicleLoad.MinDistance
 			Next
 			' For example, fixed loads of 4 and 6 plus a leading load give 4 + 6 + 6 = 16.
@@ -456,7 +456,7 @@ Public Class QuickAddVehiclesViewModel
 
 					' First pass: each load's uniform rectangle is drawn at its segment, and
 					' startw moves on by that width. Load types not listed take no width.
-					For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+					For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 						Select Case vehicleLoad.LengthType
 							Case VehicleLoadType.FixedLength, VehicleLoadType.VariableLength
 								width = vehicleLoad.MinDistance * ratioWidth
@@ -489,7 +489,7 @@ Public Class QuickAddVehiclesViewModel
 					' end of its segment. Trailing loads are skipped, so no axle is drawn
 					' after them.
 					startw = 5
-					For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+					For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 						Select Case vehicleLoad.LengthType
 							Case VehicleLoadType.FixedLength, VehicleLoadType.VariableLength
 								startw += vehicleLoad.MinDistance * ratioWidth
@@ -549,10 +549,10 @@ Public Class QuickAddVehiclesViewModel
 	''' </summary>
 	Private Sub DrawElevation()
 		_ElevationImage = Nothing
-		'only draw plan image when _SelectedItem is a frame
+		'only draw elevation image when _SelectedItem is a vehicle
 		If _SelectedItem IsNot Nothing Then
 
-			Dim frame As VehicleViewModel = TryCast(_SelectedItem, VehicleViewModel)
+			Dim vehicle As VehicleViewModel = TryCast(_SelectedItem, VehicleViewModel)
 
 			Dim drawing As New DrawingGroup
 			Dim penBlue As New Pen(Brushes.Blue, 1)
@@ -562,7 +562,7 @@ Public Class QuickAddVehiclesViewModel
 			Dim hasLeadingLoad, hasTrailingLoad As Boolean
 
 			'Get load values
-			For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+			For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 				If vehicleLoad.LengthType <> VehicleLoadType.FloatingAxleMoments AndAlso
 							vehicleLoad.LengthType <> VehicleLoadType.FloatingAxleOther Then
 					' The minimum and maximum start at 0, so the range always includes the
@@ -590,7 +590,7 @@ Public Class QuickAddVehiclesViewModel
 			If hasTrailingLoad Then trailingLength = minWidth
 
 			Dim length As Double = 0
-			For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+			For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 				If vehicleLoad.LengthType = VehicleLoadType.FixedLength OrElse vehicleLoad.LengthType = VehicleLoadType.VariableLength Then length += vehicleLoad.MinDistance
 			Next
 			length += leadingLength + trailingLength
@@ -608,7 +608,7 @@ Public Class QuickAddVehiclesViewModel
 					Dim line1, line2 As Double
 
 
-					For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+					For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 						Select Case vehicleLoad.LengthType
 							Case VehicleLoadType.FixedLength, VehicleLoadType.VariableLength
 								width = vehicleLoad.MinDistance * ratioWidth
@@ -635,7 +635,7 @@ Public Class QuickAddVehiclesViewModel
 					Next
 
 					startw = 5
-					For Each vehicleLoad As VehicleLoad In frame.Vehicle.Loads
+					For Each vehicleLoad As VehicleLoad In vehicle.Vehicle.Loads
 						Select Case vehicleLoad.LengthType
 							Case VehicleLoadType.FixedLength, VehicleLoadType.VariableLength
 								startw += vehicleLoad.MinDistance * ratioWidth
