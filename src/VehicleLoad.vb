@@ -160,8 +160,6 @@ Public Class VehicleLoad
 
 	Private Sub ReadXMLUniformLoad(ByVal element As XElement)
 
-		Dim ns As XNamespace = XMLHelper.XMLNamespace
-
 		'attributes
 		For Each att In element.Attributes
 			Select Case att.Name
@@ -181,8 +179,6 @@ Public Class VehicleLoad
 	End Sub
 
 	Private Sub ReadXMLAxleLoad(ByVal element As XElement)
-
-		Dim ns As XNamespace = XMLHelper.XMLNamespace
 
 		'attributes
 		For Each att In element.Attributes
@@ -209,8 +205,6 @@ Public Class VehicleLoad
 	''' distances and uniform load keep their current values.
 	''' </summary>
 	Friend Sub ReadXMLFloatingLoad(ByVal element As XElement)
-
-		Dim ns As XNamespace = XMLHelper.XMLNamespace
 
 		'attributes
 		For Each att In element.Attributes
